@@ -1,7 +1,40 @@
 ''' <summary>
-''' Jobs 2 to 6: recent files, toolbar, colours, the error box, version and title.
+''' Jobs 1 to 6: editor styles, recent files, toolbar, colours, the error box, version and title.
 ''' </summary>
 Public Class GVarTests
+
+    <Fact>
+    Public Sub SciEditSetFontsAndStylesStylesTheScintillaWindow()
+        gVar.Preferences.Syntax = New gVar.mSyntax With {
+            .DefaultFontName = "Courier New", .DefaultFontSize = 11, .DefaultTabSize = 4,
+            .TextForeColor = 1, .TextBackColor = 2, .TextSelectionForeColor = 3, .TextSelectionBackColor = 4,
+            .OpcodesForeColor = 5, .OpcodesBackColor = 6, .OpcodesBold = True,
+            .TagsForeColor = 7, .TagsBackColor = 8, .TagsBold = True, .TagsItalic = True,
+            .MacrosForeColor = 9, .MacrosBackColor = 10, .InstrForeColor = 11, .InstrBackColor = 12,
+            .StringsForeColor = 13, .StringsBackColor = 14, .StringsItalic = True,
+            .RemindersForeColor = 15, .RemindersBackColor = 16, .RemindersItalic = True}
+        Dim editor As New SCI_EDIT With {.Width = 300, .Height = 200}
+        Dim sci As Integer = GetWindows(editor.Handle)(0)
+        SendMessage(sci, 2373, 3, 0)
+        gVar.SciEditSetFontsAndStyles(editor)
+
+        For style As Integer = 0 To 32
+            Dim font As New System.Text.StringBuilder(64)
+            SendMessageSTR(New IntPtr(sci), 2486, style, font)
+            Assert.Equal("Courier New", font.ToString())
+            Assert.Equal(11, SendMessage(sci, 2485, style, 0))
+        Next
+        ' Style, fore, back, bold, italic, as read back with SCI_STYLEGETFORE to SCI_STYLEGETITALIC.
+        For Each expected In {(0, 1, 2, 0, 0), (1, 15, 16, 0, 1), (2, 15, 16, 0, 1), (4, 1, 2, 0, 0), (5, 5, 6, 1, 0),
+                              (6, 13, 14, 0, 1), (9, 9, 10, 0, 0), (10, 5, 6, 0, 0), (11, 1, 2, 0, 0), (16, 7, 8, 1, 1),
+                              (19, 11, 12, 0, 0), (32, 1, 2, 0, 0)}
+            Assert.Equal(expected, (expected.Item1, SendMessage(sci, 2481, expected.Item1, 0), SendMessage(sci, 2482, expected.Item1, 0),
+                                    SendMessage(sci, 2483, expected.Item1, 0), SendMessage(sci, 2484, expected.Item1, 0)))
+        Next
+        ' Tab width, caret colour, zoom, and the opaque selection colours of SCI_GETELEMENTCOLOUR.
+        Assert.Equal({4, 1, 0, &HFF000003, &HFF000004}, {SendMessage(sci, 2121, 0, 0), SendMessage(sci, 2138, 0, 0),
+                     SendMessage(sci, 2374, 0, 0), SendMessage(sci, 2753, 10, 0), SendMessage(sci, 2753, 11, 0)})
+    End Sub
 
     <Fact>
     Public Sub InsertRecentFilesPutsThePathFirstAndSavesTheList()

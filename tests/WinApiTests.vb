@@ -1,7 +1,10 @@
 ''' <summary>
-''' Jobs 9 and 10 of the WinApi module: words and bytes, and pinned addresses.
+''' Jobs 9 to 11 of the WinApi module: words and bytes, pinned addresses, other programs' windows.
 ''' </summary>
 Public Class WinApiTests
+
+    Private Const BM_GETSTATE As Integer = &HF2
+    Private Const BST_PUSHED As Integer = 4
 
     <Fact>
     Public Sub WordsAndBytesSplitAndJoin()
@@ -26,5 +29,18 @@ Public Class WinApiTests
         Finally
             pin.Free()
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub AnotherProgramsWindowsAreListedReadAndClicked()
+        Dim dialog As Integer = CreateWindowEx(0, "#32770", "Render", WS_OVERLAPPEDWINDOW, 0, 0, 300, 100, IntPtr.Zero, IntPtr.Zero, IntPtr.Zero, IntPtr.Zero)
+        Dim ok As Integer = CreateWindowEx(0, "Button", "OK", WS_CHILD, 0, 0, 80, 20, New IntPtr(dialog), IntPtr.Zero, IntPtr.Zero, IntPtr.Zero)
+        Dim cancel As Integer = CreateWindowEx(0, "Button", "Cancel", WS_CHILD, 90, 0, 80, 20, New IntPtr(dialog), IntPtr.Zero, IntPtr.Zero, IntPtr.Zero)
+
+        Dim children() As IntPtr = GetWindows(dialog)
+        Assert.Equal({New IntPtr(ok), New IntPtr(cancel)}, children)
+        Assert.Equal({"OK", "Cancel"}, children.Select(Function(child) GetWindowText(child)))
+        ClickButton(children(0))
+        Assert.Equal({BST_PUSHED, 0}, children.Select(Function(child) SendMessage(child, BM_GETSTATE, 0, 0)))
     End Sub
 End Class

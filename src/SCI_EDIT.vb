@@ -22,10 +22,13 @@ Public Class SCI_EDIT
     ''' </summary>
     Private SciWindow As Integer
 
+    ''' <summary>
+    ''' The Scintilla window is made before HandleCreated is raised, so its handlers can style it.
+    ''' </summary>
     Protected Overrides Sub OnHandleCreated(ByVal e As EventArgs)
-        MyBase.OnHandleCreated(e)
         LoadLibrary("SciLexer.dll")
         SciWindow = CreateWindowEx(0, "Scintilla", "", WS_CHILD Or WS_VISIBLE Or WS_TABSTOP, 0, 0, Width, Height, Handle, IntPtr.Zero, IntPtr.Zero, IntPtr.Zero)
+        MyBase.OnHandleCreated(e)
     End Sub
 
     Protected Overrides Sub OnResize(ByVal e As EventArgs)

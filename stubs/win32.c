@@ -55,7 +55,6 @@ typedef struct {
     int parent;
     int width, height;
     int pushed;
-    int scintilla;
     int fore[STYLES], back[STYLES], bold[STYLES], italic[STYLES], size[STYLES];
     char font[STYLES][NAME_LENGTH];
     int tabWidth, caretFore, zoom;
@@ -69,6 +68,11 @@ static int sciLexerLoaded;
 static Window *find(int hwnd)
 {
     return hwnd >= 1 && hwnd <= windowCount ? &windows[hwnd - 1] : NULL;
+}
+
+static int isScintilla(const char *className)
+{
+    return className != NULL && strcasecmp(className, "Scintilla") == 0;
 }
 
 static void copy(char *to, const char *from, size_t size)
@@ -89,9 +93,8 @@ int CreateWindowExA(int exStyle, const char *className, const char *windowName, 
                     int x, int y, int width, int height,
                     intptr_t parent, intptr_t menu, intptr_t instance, intptr_t param)
 {
-    int scintilla = className != NULL && strcasecmp(className, "Scintilla") == 0;
     Window *w;
-    if (windowCount == MAX_WINDOWS || (scintilla && !sciLexerLoaded))
+    if (windowCount == MAX_WINDOWS || (isScintilla(className) && !sciLexerLoaded))
         return 0;
     w = &windows[windowCount++];
     memset(w, 0, sizeof *w);
@@ -100,20 +103,20 @@ int CreateWindowExA(int exStyle, const char *className, const char *windowName, 
     w->parent = (int)parent;
     w->width = width;
     w->height = height;
-    w->scintilla = scintilla;
     return windowCount;
 }
 
 /* Children in creation order; a parent need not be in the table. */
 int GetWindow(int hwnd, int command)
 {
+    Window *w = find(hwnd);
     int from, parent, i;
     if (command == GW_CHILD) {
         from = 0;
         parent = hwnd;
-    } else if (command == GW_HWNDNEXT && find(hwnd) != NULL) {
+    } else if (command == GW_HWNDNEXT && w != NULL) {
         from = hwnd;
-        parent = find(hwnd)->parent;
+        parent = w->parent;
     } else {
         return 0;
     }
@@ -198,5 +201,5 @@ intptr_t SendMessageA(int hwnd, int message, int wParam, intptr_t lParam)
     case BM_SETSTATE: w->pushed = wParam != 0; return 0;
     case BM_GETSTATE: return w->pushed ? BST_PUSHED : 0;
     }
-    return w->scintilla ? scintillaMessage(w, message, wParam, lParam) : 0;
+    return isScintilla(w->className) ? scintillaMessage(w, message, wParam, lParam) : 0;
 }

@@ -11,7 +11,7 @@ Module WinApi
     Public Const WM_MOVE = &H3
     Public Const WM_MOUSEHOVER As Integer = &H2A1
     Public Const WM_KEYUP = &H101
-    Public Const WM_SYSKEYDOWN = &H10
+    Public Const WM_SYSKEYDOWN = &H104
     Public Const WM_MOUSEMOVE As Integer = &H200
     Public Const WM_CONTEXTMENU = &H7B
     ''' <summary>
@@ -160,15 +160,14 @@ Module WinApi
 
     ''' <summary>
     ''' Pinning throws ArgumentException for objects that are not blittable; a value type is boxed
-    ''' first, so the pin is on the box.
+    ''' first, so the pin is on the box. The pin is never freed, so the address stays valid for
+    ''' native code after the return, and the object stays alive and in place.
     ''' </summary>
     Function VarPtr(ByVal o As Object) As Integer
 
         Dim gch As GCHandle = GCHandle.Alloc(o, GCHandleType.Pinned)
 
         VarPtr = gch.AddrOfPinnedObject.ToInt32()
-
-        gch.Free()
 
     End Function
 
@@ -180,8 +179,6 @@ Module WinApi
         Dim gch As GCHandle = GCHandle.Alloc(o, GCHandleType.Pinned)
 
         VarPtrIntPtr = gch.AddrOfPinnedObject
-
-        gch.Free()
 
     End Function
 

@@ -19,16 +19,22 @@ Public Class WinApiTests
 
     <Fact>
     Public Sub VarPtrGivesTheAddressOfTheData()
-        Dim data() As Integer = {11, 22, 33}
-        Dim pin As GCHandle = GCHandle.Alloc(data, GCHandleType.Pinned)
-        Try
-            Dim address As IntPtr = VarPtrIntPtr(data)
-            Assert.Equal(pin.AddrOfPinnedObject(), address)
-            Assert.Equal(22, Marshal.ReadInt32(address, 4))
-            Assert.Equal(BitConverter.ToInt32(BitConverter.GetBytes(address.ToInt64()), 0), VarPtr(data))
-        Finally
-            pin.Free()
-        End Try
+        ' Made in a lambda, arrays and addresses live in its closure, so no stack slot pins them while the collector runs.
+        Dim holder As New List(Of Integer())
+        Dim lowBits As Integer
+        Dim address As IntPtr
+        Dim pinInAnotherFrame As Action = Sub()
+                                              holder.Add({11, 22, 33})
+                                              holder.Add({44, 55})
+                                              lowBits = VarPtr(holder(0))
+                                              address = VarPtrIntPtr(holder(1))
+                                          End Sub
+        pinInAnotherFrame()
+        GC.Collect()
+        Assert.Equal(lowBits, VarPtr(holder(0)))
+        Assert.Equal(address, VarPtrIntPtr(holder(1)))
+        Assert.Equal(55, Marshal.ReadInt32(address, 4))
+        Assert.Equal(BitConverter.ToInt32(BitConverter.GetBytes(address.ToInt64()), 0), VarPtr(holder(1)))
     End Sub
 
     <Fact>

@@ -14,10 +14,7 @@ Module WinApi
     Public Const WM_SYSKEYDOWN = &H104
     Public Const WM_MOUSEMOVE As Integer = &H200
     Public Const WM_CONTEXTMENU = &H7B
-    ''' <summary>
-    ''' 513 is &amp;H201, the message just before WM_LBUTTONUP at &amp;H202.
-    ''' </summary>
-    Public Const WM_LBUTTONDOWN As Integer = 513
+    Public Const WM_LBUTTONDOWN As Integer = &H201
     Public Const VK_TAB As Integer = &H9
     ''' <summary>
     ''' The hex literal is an Integer with only the sign bit set, value -2147483648.
@@ -211,7 +208,7 @@ Module WinApi
         ' WM_GETTEXT counts the terminating null in its buffer size, hence the extra one; a
         ' five-character title needs a buffer of 6.
         Dim StringBuilder As New System.Text.StringBuilder(WindowTextLength.ToInt32 + 1)
-        Dim strlength As IntPtr = SendMessageSTR(WindowHandle, WM_GETTEXT, WindowTextLength.ToInt32 + 1, StringBuilder)
+        SendMessageSTR(WindowHandle, WM_GETTEXT, WindowTextLength.ToInt32 + 1, StringBuilder)
         Return StringBuilder.ToString
 
     End Function

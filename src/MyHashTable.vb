@@ -30,11 +30,11 @@ Public Class MyHashTable
         ' Whitespace runs become one space and the ends are trimmed; then only the first run of
         ' digits, up to three long, is padded to three, so 'A 12' gives 'A 012' and '1234' stays
         ' as it is.
-        Dim pattern As String = "\s{1,}"
-        Dim pattern1 As String = "\d{1,3}"
-        Dim r As New System.Text.RegularExpressions.Regex(pattern1)
+        Dim spacesPattern As String = "\s{1,}"
+        Dim digitsPattern As String = "\d{1,3}"
+        Dim r As New System.Text.RegularExpressions.Regex(digitsPattern)
         Dim m As System.Text.RegularExpressions.Match
-        Dim result As String = System.Text.RegularExpressions.Regex.Replace(Text, pattern, " ")
+        Dim result As String = System.Text.RegularExpressions.Regex.Replace(Text, spacesPattern, " ")
         result = result.Trim(" "c)
         m = r.Match(result)
         If m.Success Then

@@ -126,9 +126,9 @@ Public Class gVar
         mSciEdit.StyleSetItalic(2, Preferences.Syntax.RemindersItalic)
 
         'Operators( VBCS_OPERATOR )
-        mSciEdit.StyleSetFore(4, Preferences.Syntax.TextForeColor)
         ' Operators get colours only; the bold and italic of styles 0, 4, 10, 11 and 32 are left
         ' as they were.
+        mSciEdit.StyleSetFore(4, Preferences.Syntax.TextForeColor)
         mSciEdit.StyleSetBack(4, Preferences.Syntax.TextBackColor)
 
         'Opcodes( VBCS_OPCODE )

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Jobs 1 to 6: editor styles, recent files, toolbar, colours, the error box, version and title.
+''' Editor styles, recent files, toolbar, colours, the error box, version and title.
 ''' </summary>
 Public Class GVarTests
 

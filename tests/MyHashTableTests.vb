@@ -1,5 +1,5 @@
 ''' <summary>
-''' Jobs 7 and 8: comparing key sets and formatting a line.
+''' Comparing key sets and formatting a line.
 ''' </summary>
 Public Class MyHashTableTests
 

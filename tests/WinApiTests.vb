@@ -1,5 +1,5 @@
 ''' <summary>
-''' Jobs 9 to 11 of the WinApi module: words and bytes, pinned addresses, other programs' windows.
+''' The WinApi module: words and bytes, pinned addresses, other programs' windows.
 ''' </summary>
 Public Class WinApiTests
 

@@ -181,7 +181,6 @@ static intptr_t scintillaMessage(Window *w, int message, int wParam, intptr_t lP
 intptr_t SendMessageA(int hwnd, int message, int wParam, intptr_t lParam)
 {
     Window *w = find(hwnd);
-    size_t length;
     if (w == NULL)
         return 0;
     switch (message) {
@@ -190,12 +189,8 @@ intptr_t SendMessageA(int hwnd, int message, int wParam, intptr_t lParam)
     case WM_GETTEXT:
         if (wParam <= 0 || lParam == 0)
             return 0;
-        length = strlen(w->text);
-        if (length > (size_t)wParam - 1)
-            length = (size_t)wParam - 1;
-        memcpy((char *)lParam, w->text, length);
-        ((char *)lParam)[length] = '\0';
-        return (intptr_t)length;
+        copy((char *)lParam, w->text, (size_t)wParam);
+        return (intptr_t)strlen((char *)lParam);
     case WM_LBUTTONDOWN: w->pushed = 1; return 0;
     case WM_LBUTTONUP: w->pushed = 0; return 0;
     case BM_SETSTATE: w->pushed = wParam != 0; return 0;
